@@ -39,6 +39,8 @@ Public Class MainForm
         userurl = BaseURL.Text
         If CheckName.Checked Then
             logname = "thread"
+        Else
+            logname = ""
         End If
     End Sub
 
@@ -425,8 +427,9 @@ Public Class MainForm
         Control.CheckForIllegalCrossThreadCalls = True
 
         If batch = True Then
-            ' Ends the program after a batch run, and closing the form still saves the settings.
-            Application.Exit()
+            ' Ends the program after a batch run, on the form's own thread; closing the form still
+            ' saves the settings.
+            Invoke(New MethodInvoker(AddressOf Application.Exit))
         End If
     End Sub
 
