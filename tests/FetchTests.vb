@@ -1,0 +1,58 @@
+Imports System.Text
+
+' 実行 (ReadLogFromI) and ReadLog against the board stand-in.
+Public Class FetchTests
+    Private Shared ReadOnly enc As Encoding = Encoding.GetEncoding("Shift_JIS")
+
+    <Fact>
+    Public Sub ReadLogFromISavesEveryPageOfThreadsByKeyWithoutIdOrPass()
+        Dim folder As String = NewFolder()
+        Dim form As MainForm = FormFor("landanor", folder)
+        Assert.Equal({"処理が終了しました"}, CloseDialogs(AddressOf form.ReadLogFromI))
+        Assert.Equal(Enumerable.Range(1001, 12).Select(Function(k) k & ".html"), SavedFiles(folder))
+        For Each saved As String In Directory.GetFiles(folder)
+            Dim text As String = File.ReadAllText(saved, enc)
+            Assert.DoesNotContain(BoardId, text)
+            Assert.DoesNotContain(BoardPass, text)
+        Next
+        Assert.Contains("<td width=""80%"">次回の会合</td>", File.ReadAllText(Path.Combine(folder, "1004.html"), enc))
+    End Sub
+
+    <Fact>
+    Public Sub SaveByThreadNameReplacesCharactersThatFileNamesCannotHold()
+        Dim folder As String = NewFolder()
+        Dim form As MainForm = FormFor("landanor", folder)
+        form.CheckName.Checked = True
+        form.setParam()
+        CloseDialogs(AddressOf form.ReadLogFromI)
+        Dim files() As String = SavedFiles(folder)
+        Assert.Equal(12, files.Length)
+        Assert.Contains("質問_ A_B は_ _C_D_ _ _E_ _ F.html", files)
+        Assert.Contains("次回の会合.html", files)
+    End Sub
+
+    <Fact>
+    Public Sub ReadLogSavesTheThreadsOfItsListPage()
+        Dim folder As String = NewFolder()
+        Dim form As MainForm = FormFor("sen04", folder)
+        Assert.Equal({"処理が終了しました"}, CloseDialogs(AddressOf form.ReadLog))
+        Assert.Equal({"2001.html"}, SavedFiles(folder))
+    End Sub
+
+    <Theory>
+    <InlineData("missing folder", "landanor", BoardPass, "フォルダが存在しません!!")>
+    <InlineData("wrong pass", "landanor", "wrong", "処理が終了しました")>
+    <InlineData("unknown room", "nosuchroom", BoardPass, "404")>
+    Public Sub FailedRunsSaveNothing(failure As String, room As String, password As String, message As String)
+        Dim folder As String = NewFolder()
+        If failure = "missing folder" Then Directory.Delete(folder)
+        Dim form As MainForm = FormFor(room, folder, password)
+        Dim texts As List(Of String) = CloseDialogs(AddressOf form.ReadLogFromI)
+        Assert.Contains(message, Assert.Single(texts))
+        If failure = "missing folder" Then
+            Assert.False(Directory.Exists(folder))
+        Else
+            Assert.Empty(SavedFiles(folder))
+        End If
+    End Sub
+End Class
