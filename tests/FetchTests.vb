@@ -1,9 +1,5 @@
-Imports System.Text
-
 ' 実行 (ReadLogFromI) and ReadLog against the board stand-in.
 Public Class FetchTests
-    Private Shared ReadOnly enc As Encoding = Encoding.GetEncoding("Shift_JIS")
-
     <Fact>
     Public Sub ReadLogFromISavesEveryPageOfThreadsByKeyWithoutIdOrPass()
         Dim folder As String = NewFolder()
@@ -11,11 +7,11 @@ Public Class FetchTests
         Assert.Equal({"処理が終了しました"}, CloseDialogs(AddressOf form.ReadLogFromI))
         Assert.Equal(Enumerable.Range(1001, 12).Select(Function(k) k & ".html"), SavedFiles(folder))
         For Each saved As String In Directory.GetFiles(folder)
-            Dim text As String = File.ReadAllText(saved, enc)
+            Dim text As String = File.ReadAllText(saved, ShiftJis)
             Assert.DoesNotContain(BoardId, text)
             Assert.DoesNotContain(BoardPass, text)
         Next
-        Assert.Contains("<td width=""80%"">次回の会合</td>", File.ReadAllText(Path.Combine(folder, "1004.html"), enc))
+        Assert.Contains("<td width=""80%"">次回の会合</td>", File.ReadAllText(Path.Combine(folder, "1004.html"), ShiftJis))
     End Sub
 
     <Fact>

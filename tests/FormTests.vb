@@ -1,5 +1,3 @@
-Imports System.Text
-
 ' /batch, スレッド名で保存する, テキスト変換 and ブラウズ.
 Public Class FormTests
     <Fact>
@@ -35,7 +33,6 @@ Public Class FormTests
 
     <Fact>
     Public Sub Html2TxtWritesTitlePostsAndBodies()
-        Dim enc As Encoding = Encoding.GetEncoding("Shift_JIS")
         Dim folder As String = NewFolder()
         Dim form As MainForm = FormFor("landanor", folder)
         CloseDialogs(AddressOf form.ReadLog)
@@ -44,21 +41,17 @@ Public Class FormTests
         Dim expected As String = "[3:2] 質問: A/B は? ""C\D"" * <E> | F" & nl & nl &
             " 1 太郎 2026/01/03 10:00" & nl & "質問: A/B は? <重要>について書きます。" & vbCrLf & "よろしく。" & nl & nl & nl &
             " 2 花子 2026/01/03 12:30" & nl & "A & B <b>太字</b> > 引用" & nl & nl & nl
-        Assert.Equal(expected, File.ReadAllText(Path.Combine(folder, "1003.txt"), enc))
+        Assert.Equal(expected, File.ReadAllText(Path.Combine(folder, "1003.txt"), ShiftJis))
         Assert.Equal(24, SavedFiles(folder).Length)
     End Sub
 
     <Fact>
     Public Sub CancelledBrowseKeepsTheFolder()
-        Dim form As New MainForm
-        Try
-            form.Show()
-            form.savedir.Text = "/tmp/kept-folder"
-            CloseDialogs(AddressOf form.filebtn.PerformClick)
-            Assert.Equal("/tmp/kept-folder", form.savedir.Text)
-        Finally
-            form.Close() ' its write also ends libodbcinst's cache of the file's reads
-            File.Delete(IniPath)
-        End Try
+        WithShownForm(
+            Sub(form)
+                form.savedir.Text = "/tmp/kept-folder"
+                CloseDialogs(AddressOf form.filebtn.PerformClick)
+                Assert.Equal("/tmp/kept-folder", form.savedir.Text)
+            End Sub)
     End Sub
 End Class

@@ -28,15 +28,11 @@ Public Class SettingsTests
     <Fact>
     Public Sub WithoutIniTheFieldsShowTheDefaults()
         File.Delete(IniPath)
-        Dim form As New MainForm
-        Try
-            form.Show()
-            Assert.Equal({"C:\LANDANOR\", "", "", "san17", "http://host.example/cgi-bin/"},
-                         {form.savedir.Text, form.ID.Text, form.pass.Text, form.LANDANORNo.Text, form.BaseURL.Text})
-            Assert.False(form.CheckName.Checked)
-        Finally
-            form.Close() ' its write also ends libodbcinst's cache of the file's reads
-            File.Delete(IniPath)
-        End Try
+        WithShownForm(
+            Sub(form)
+                Assert.Equal({"C:\LANDANOR\", "", "", "san17", "http://host.example/cgi-bin/"},
+                             {form.savedir.Text, form.ID.Text, form.pass.Text, form.LANDANORNo.Text, form.BaseURL.Text})
+                Assert.False(form.CheckName.Checked)
+            End Sub)
     End Sub
 End Class

@@ -9,6 +9,7 @@ Friend Module TestBoard
     Public Const BoardPass As String = "secret"
     Public ReadOnly BaseUrl As String = StartBoard()
     Public ReadOnly IniPath As String = Path.Combine(Application.StartupPath, "landanor.ini")
+    Public ReadOnly ShiftJis As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")
 
     Private Function StartBoard() As String
         Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
@@ -37,6 +38,19 @@ Friend Module TestBoard
         form.setParam()
         Return form
     End Function
+
+    ' Shows a MainForm as the program does and runs test on it, then closes it: closing writes
+    ' landanor.ini (which also ends libodbcinst's cache of the file's reads), and the file is removed.
+    Public Sub WithShownForm(test As Action(Of MainForm))
+        Dim form As New MainForm
+        Try
+            form.Show()
+            test(form)
+        Finally
+            form.Close()
+            File.Delete(IniPath)
+        End Try
+    End Sub
 
     ' Runs action while a timer on this thread closes every other form it opens; returns the
     ' texts of the message boxes.

@@ -49,10 +49,6 @@ Public Class Board
         listener.BeginGetContext(AddressOf OnRequest, Nothing)
     End Sub
 
-    Public Sub [Stop]()
-        listener.Close()
-    End Sub
-
     Private Sub OnRequest(ar As IAsyncResult)
         Dim context As HttpListenerContext
         Try
