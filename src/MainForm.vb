@@ -189,67 +189,67 @@ Public Class MainForm
                 ' existing .txt.
                 fname = Path.GetFileNameWithoutExtension(txtFile(i)) + ".txt"
 
-                Dim buff As StreamReader = New StreamReader(txtFile(i), enc)
-                Dim fs As New StreamWriter(Path.Combine(userfolder, fname), False, enc)
-                Dim status As Integer = 1
-                ' State 1 looks for the title line, 2 for a user line, and 3 for the body, which
-                ' then returns to 2. A </table> seen in state 3 sets 4, which no case handles, so
-                ' the rest of the file is skipped.
-                While buff.Peek >= 0
-                    Dim line As String = buff.ReadLine()
-                    Dim reg As String
-                    Dim regc As Regex
-                    Dim m0 As Match
-                    Select Case status
-                        Case 1
-                            'タイトル行
-                            '<td width="10%"> <a name="20"></a>[046]</td><td width="80%">スレッドタイトル</td>
-                            reg = "^\<td width=""10%"">\<a name=""\d+""\>\</a\>(\[\d+\:\d+\])\</td\>\<td width=""80%""\>(.*)\</td\>"
-                            regc = New Regex(reg)
-                            m0 = regc.Match(line)
-                            If m0.Success Then
-                                status = 2
-                                fs.WriteLine(m0.Groups(1).Value + " " + m0.Groups(2).Value)
-                                fs.WriteLine()
-                            End If
-                        Case 2
-                            'ユーザー行
-                            reg = "(\d+).+ class=""bbs""\>\<font.+\>(.+)\</font\>\</a\> (.+)\</td\>"
-                            regc = New Regex(reg)
-                            m0 = regc.Match(line)
-                            If m0.Success Then
-                                status = 3
-                                fs.WriteLine(" " + m0.Groups(1).Value + " " + m0.Groups(2).Value + " " + m0.Groups(3).Value)
-                            End If
-                        Case 3
-                            'スレッド本文
-                            reg = "class=""msg""\>(.*)\</td\>"
-                            regc = New Regex(reg)
-                            m0 = regc.Match(line)
-                            If m0.Success Then
-                                status = 2
-                                '本文の置換
-                                line = Regex.Replace(m0.Groups(1).Value, "\<BR\>", vbCrLf, RegexOptions.IgnoreCase)
-                                'URLを採用
-                                line = Regex.Replace(line, "\<a href=.+\>(.+)\</a\>", "$1", RegexOptions.IgnoreCase)
-                                '文字実態参照
-                                line = Regex.Replace(line, "&gt;", ">", RegexOptions.IgnoreCase)
-                                line = Regex.Replace(line, "&lt;", "<", RegexOptions.IgnoreCase)
-                                line = Regex.Replace(line, "&amp;", "&", RegexOptions.IgnoreCase)
-                                line = Regex.Replace(line, "&quot;", """", RegexOptions.IgnoreCase)
-                                line = Regex.Replace(line, "&nbsp;", " ", RegexOptions.IgnoreCase)
-                                fs.WriteLine(line)
-                                fs.WriteLine()
-                                fs.WriteLine()
-                            Else
-                                If Regex.IsMatch(line, "\</table\>") Then
-                                    status = 4
-                                End If
-                            End If
-                    End Select
-                End While
-                fs.Close()
-                buff.Close()
+                Using buff As StreamReader = New StreamReader(txtFile(i), enc)
+                    Using fs As New StreamWriter(Path.Combine(userfolder, fname), False, enc)
+                        Dim status As Integer = 1
+                        ' State 1 looks for the title line, 2 for a user line, and 3 for the body, which
+                        ' then returns to 2. A </table> seen in state 3 sets 4, which no case handles, so
+                        ' the rest of the file is skipped.
+                        While buff.Peek >= 0
+                            Dim line As String = buff.ReadLine()
+                            Dim reg As String
+                            Dim regc As Regex
+                            Dim m0 As Match
+                            Select Case status
+                                Case 1
+                                    'タイトル行
+                                    '<td width="10%"> <a name="20"></a>[046]</td><td width="80%">スレッドタイトル</td>
+                                    reg = "^\<td width=""10%"">\<a name=""\d+""\>\</a\>(\[\d+\:\d+\])\</td\>\<td width=""80%""\>(.*)\</td\>"
+                                    regc = New Regex(reg)
+                                    m0 = regc.Match(line)
+                                    If m0.Success Then
+                                        status = 2
+                                        fs.WriteLine(m0.Groups(1).Value + " " + m0.Groups(2).Value)
+                                        fs.WriteLine()
+                                    End If
+                                Case 2
+                                    'ユーザー行
+                                    reg = "(\d+).+ class=""bbs""\>\<font.+\>(.+)\</font\>\</a\> (.+)\</td\>"
+                                    regc = New Regex(reg)
+                                    m0 = regc.Match(line)
+                                    If m0.Success Then
+                                        status = 3
+                                        fs.WriteLine(" " + m0.Groups(1).Value + " " + m0.Groups(2).Value + " " + m0.Groups(3).Value)
+                                    End If
+                                Case 3
+                                    'スレッド本文
+                                    reg = "class=""msg""\>(.*)\</td\>"
+                                    regc = New Regex(reg)
+                                    m0 = regc.Match(line)
+                                    If m0.Success Then
+                                        status = 2
+                                        '本文の置換
+                                        line = Regex.Replace(m0.Groups(1).Value, "\<BR\>", vbCrLf, RegexOptions.IgnoreCase)
+                                        'URLを採用
+                                        line = Regex.Replace(line, "\<a href=.+\>(.+)\</a\>", "$1", RegexOptions.IgnoreCase)
+                                        '文字実態参照
+                                        line = Regex.Replace(line, "&gt;", ">", RegexOptions.IgnoreCase)
+                                        line = Regex.Replace(line, "&lt;", "<", RegexOptions.IgnoreCase)
+                                        line = Regex.Replace(line, "&amp;", "&", RegexOptions.IgnoreCase)
+                                        line = Regex.Replace(line, "&quot;", """", RegexOptions.IgnoreCase)
+                                        line = Regex.Replace(line, "&nbsp;", " ", RegexOptions.IgnoreCase)
+                                        fs.WriteLine(line)
+                                        fs.WriteLine()
+                                        fs.WriteLine()
+                                    Else
+                                        If Regex.IsMatch(line, "\</table\>") Then
+                                            status = 4
+                                        End If
+                                    End If
+                            End Select
+                        End While
+                    End Using
+                End Using
             Next
             MsgBox("変換が終了しました")
         Catch ex As Exception
