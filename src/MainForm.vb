@@ -67,11 +67,11 @@ Public Class MainForm
                 bbsReq.Method = "post"
                 bbsReq.ContentType = "application/x-www-form-urlencoded"
 
-                Dim param As String = "id=" + userid + "&pass=" + userpass + "&page=" & page
+                Dim param As String = "id=" + WebUtility.UrlEncode(userid) + "&pass=" + WebUtility.UrlEncode(userpass) + "&page=" & page
                 ' Incremented after use, so the first request asks for page=0.
                 page += 1
 
-                ' Encoding.ASCII turns any non-ASCII character in the id or pass into "?".
+                ' UrlEncode leaves only ASCII: a non-ASCII character in the id or pass is sent as UTF-8.
                 Dim postDataBytes As Byte() = System.Text.Encoding.ASCII.GetBytes(param)
 
                 ' ContentLength has to be set before GetRequestStream is called.
@@ -115,7 +115,7 @@ Public Class MainForm
                     bbsReq.Method = "post"
                     bbsReq.ContentType = "application/x-www-form-urlencoded"
 
-                    param = "id=" + userid + "&pass=" + userpass + "&mode=read&key=" + rmb.Groups(1).Value
+                    param = "id=" + WebUtility.UrlEncode(userid) + "&pass=" + WebUtility.UrlEncode(userpass) + "&mode=read&key=" + rmb.Groups(1).Value
                     postDataBytes = System.Text.Encoding.ASCII.GetBytes(param)
 
                     bbsReq.ContentLength = postDataBytes.Length
@@ -278,7 +278,7 @@ Public Class MainForm
             bbsReq.ContentType = "application/x-www-form-urlencoded"
 
             'パラメータとしてid:passを指定"id=xxxx&pass=ooo"
-            Dim param As String = "id=" + userid + "&pass=" + userpass
+            Dim param As String = "id=" + WebUtility.UrlEncode(userid) + "&pass=" + WebUtility.UrlEncode(userpass)
 
             Dim postDataBytes As Byte() = System.Text.Encoding.ASCII.GetBytes(param)
 
@@ -315,7 +315,7 @@ Public Class MainForm
                 bbsReq.Method = "post"
                 bbsReq.ContentType = "application/x-www-form-urlencoded"
 
-                param = "id=" & userid & "&pass=" & userpass & "&mode=read&key=" & rmb.Groups(1).Value
+                param = "id=" & WebUtility.UrlEncode(userid) & "&pass=" & WebUtility.UrlEncode(userpass) & "&mode=read&key=" & rmb.Groups(1).Value
                 postDataBytes = System.Text.Encoding.ASCII.GetBytes(param)
 
                 bbsReq.ContentLength = postDataBytes.Length

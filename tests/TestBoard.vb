@@ -6,7 +6,8 @@ Imports System.Reflection
 ' and a closer for the message boxes and dialogs that the program brings up.
 Friend Module TestBoard
     Public Const BoardId As String = "user1"
-    Public Const BoardPass As String = "secret"
+    ' Holds the characters that a form post has to escape.
+    Public Const BoardPass As String = "se&c=r+t%"
     Public ReadOnly BaseUrl As String = StartBoard()
     Public ReadOnly IniPath As String = Path.Combine(Application.StartupPath, "landanor.ini")
     Public ReadOnly ShiftJis As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")
