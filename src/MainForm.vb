@@ -54,7 +54,7 @@ Public Class MainForm
                 MsgBox("フォルダが存在しません!!")
                 Exit Try
             End If
-            StatusLabel.Text = "LOGスレッド 取得中..."
+            Invoke(New MethodInvoker(Sub() StatusLabel.Text = "LOGスレッド 取得中..."))
             URLi = userurl + landanor + "/i-mybbs.cgi"
 
             URL = userurl + landanor + "/mybbs.cgi"
@@ -151,7 +151,7 @@ Public Class MainForm
                     fname = fname & ".html"
 
                     'ファイル名の表示
-                    StatusLabel.Text = "LOGスレッド #" + rmb2.Groups(1).Value + " " + rmb2.Groups(2).Value + " 書き込み中..."
+                    Invoke(New MethodInvoker(Sub() StatusLabel.Text = "LOGスレッド #" + rmb2.Groups(1).Value + " " + rmb2.Groups(2).Value + " 書き込み中..."))
 
                     'テキスト・ファイルを新規作成
                     Dim fs As New StreamWriter(Path.Combine(userfolder, fname), False, enc)
@@ -177,7 +177,7 @@ Public Class MainForm
         End Try
 
         ' Runs after both success and failure, so the status always returns to the app name.
-        StatusLabel.Text = appname
+        Invoke(New MethodInvoker(Sub() StatusLabel.Text = appname))
     End Sub
 
     Public Sub Html2Txt()
@@ -417,13 +417,13 @@ Public Class MainForm
     Private Sub BackgroundWorker1_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
         running = True
         Control.CheckForIllegalCrossThreadCalls = False
-        Button1.Enabled = False
+        Invoke(New MethodInvoker(Sub() Button1.Enabled = False))
 
         ReadLogFromI()
 
         running = False
 
-        Button1.Enabled = True
+        Invoke(New MethodInvoker(Sub() Button1.Enabled = True))
         Control.CheckForIllegalCrossThreadCalls = True
 
         If batch = True Then

@@ -1,10 +1,21 @@
-' 実行 (ReadLogFromI) and ReadLog against the board stand-in.
+' 実行 (ReadLogFromI on the worker) and ReadLog against the board stand-in.
 Public Class FetchTests
     <Fact>
-    Public Sub ReadLogFromISavesEveryPageOfThreadsByKeyWithoutIdOrPass()
+    Public Sub RunSavesEveryPageOfThreadsByKeyWithoutIdOrPass()
         Dim folder As String = NewFolder()
-        Dim form As MainForm = FormFor("landanor", folder)
-        Assert.Equal({"処理が終了しました"}, CloseDialogs(AddressOf form.ReadLogFromI))
+        WithShownForm(
+            Sub(form)
+                FormFor("landanor", folder, form:=form)
+                Dim formThread As Integer = Threading.Thread.CurrentThread.ManagedThreadId
+                Dim changedOn As New List(Of Integer)
+                AddHandler form.StatusLabel.TextChanged, Sub() changedOn.Add(Threading.Thread.CurrentThread.ManagedThreadId)
+                AddHandler form.Button1.EnabledChanged, Sub() changedOn.Add(Threading.Thread.CurrentThread.ManagedThreadId)
+                Assert.Equal({"処理が終了しました"}, ClickRun(form))
+                Assert.NotEmpty(changedOn)
+                Assert.All(changedOn, Sub(id) Assert.Equal(formThread, id))
+                Assert.True(form.Button1.Enabled)
+                Assert.Equal(appname, form.StatusLabel.Text)
+            End Sub)
         Assert.Equal(Enumerable.Range(1001, 12).Select(Function(k) k & ".html"), SavedFiles(folder))
         For Each saved As String In Directory.GetFiles(folder)
             Dim text As String = File.ReadAllText(saved, ShiftJis)
@@ -17,10 +28,12 @@ Public Class FetchTests
     <Fact>
     Public Sub SaveByThreadNameReplacesCharactersThatFileNamesCannotHold()
         Dim folder As String = NewFolder()
-        Dim form As MainForm = FormFor("landanor", folder)
-        form.CheckName.Checked = True
-        form.setParam()
-        CloseDialogs(AddressOf form.ReadLogFromI)
+        WithShownForm(
+            Sub(form)
+                FormFor("landanor", folder, form:=form)
+                form.CheckName.Checked = True
+                ClickRun(form)
+            End Sub)
         Dim files() As String = SavedFiles(folder)
         Assert.Equal(12, files.Length)
         Assert.Contains("質問_ A_B は_ _C_D_ _ _E_ _ F.html", files)
@@ -42,9 +55,7 @@ Public Class FetchTests
     Public Sub FailedRunsSaveNothing(failure As String, room As String, password As String, message As String)
         Dim folder As String = NewFolder()
         If failure = "missing folder" Then Directory.Delete(folder)
-        Dim form As MainForm = FormFor(room, folder, password)
-        Dim texts As List(Of String) = CloseDialogs(AddressOf form.ReadLogFromI)
-        Assert.Contains(message, Assert.Single(texts))
+        WithShownForm(Sub(form) Assert.Contains(message, Assert.Single(ClickRun(FormFor(room, folder, password, form)))))
         If failure = "missing folder" Then
             Assert.False(Directory.Exists(folder))
         Else

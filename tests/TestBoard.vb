@@ -28,9 +28,10 @@ Friend Module TestBoard
         Return folder
     End Function
 
-    ' A form that is not shown, its fields filled as a user would before a click.
-    Public Function FormFor(room As String, folder As String, Optional password As String = BoardPass) As MainForm
-        Dim form As New MainForm
+    ' Fills the fields of form (a new one, not shown, if none is given) as a user would before a click.
+    Public Function FormFor(room As String, folder As String, Optional password As String = BoardPass,
+                            Optional form As MainForm = Nothing) As MainForm
+        If form Is Nothing Then form = New MainForm
         form.BaseURL.Text = BaseUrl
         form.LANDANORNo.Text = room
         form.ID.Text = BoardId
@@ -72,6 +73,18 @@ Friend Module TestBoard
             action()
         End Using
         Return texts
+    End Function
+
+    ' Clicks 実行 on a shown form and waits for the worker's run, closing the dialogs it brings up;
+    ' returns their texts.
+    Public Function ClickRun(form As MainForm) As List(Of String)
+        Return CloseDialogs(
+            Sub()
+                form.Button1.PerformClick()
+                Do While form.BackgroundWorker1.IsBusy
+                    Application.DoEvents()
+                Loop
+            End Sub)
     End Function
 
     Public Function SavedFiles(folder As String) As String()
