@@ -370,7 +370,7 @@ Public Class MainForm
         StatusLabel.Text = appname
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim arg As String
 
         ' The /batch flag is matched without regard to case.
