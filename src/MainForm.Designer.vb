@@ -28,7 +28,7 @@ Partial Class MainForm
         Me.ID = New System.Windows.Forms.TextBox()
         Me.pass = New System.Windows.Forms.TextBox()
         Me.LANDANORNo = New System.Windows.Forms.TextBox()
-        Me.LABELURL = New System.Windows.Forms.Label()
+        Me.LANDANORLabel = New System.Windows.Forms.Label()
         Me.Label3 = New System.Windows.Forms.Label()
         Me.savedir = New System.Windows.Forms.TextBox()
         Me.filebtn = New System.Windows.Forms.Button()
@@ -93,14 +93,14 @@ Partial Class MainForm
         Me.LANDANORNo.TabIndex = 3
         Me.LANDANORNo.Text = "sen04"
         '
-        'LABELURL
+        'LANDANORLabel
         '
-        Me.LABELURL.AutoSize = True
-        Me.LABELURL.Location = New System.Drawing.Point(8, 75)
-        Me.LABELURL.Name = "LABELURL"
-        Me.LABELURL.Size = New System.Drawing.Size(39, 12)
-        Me.LABELURL.TabIndex = 7
-        Me.LABELURL.Text = "SFO期"
+        Me.LANDANORLabel.AutoSize = True
+        Me.LANDANORLabel.Location = New System.Drawing.Point(8, 75)
+        Me.LANDANORLabel.Name = "LANDANORLabel"
+        Me.LANDANORLabel.Size = New System.Drawing.Size(39, 12)
+        Me.LANDANORLabel.TabIndex = 7
+        Me.LANDANORLabel.Text = "SFO期"
         '
         'Label3
         '
@@ -196,7 +196,7 @@ Partial Class MainForm
         Me.Controls.Add(Me.filebtn)
         Me.Controls.Add(Me.savedir)
         Me.Controls.Add(Me.Label3)
-        Me.Controls.Add(Me.LABELURL)
+        Me.Controls.Add(Me.LANDANORLabel)
         Me.Controls.Add(Me.LANDANORNo)
         Me.Controls.Add(Me.pass)
         Me.Controls.Add(Me.ID)
@@ -218,7 +218,7 @@ Partial Class MainForm
     Friend WithEvents ID As System.Windows.Forms.TextBox
     Friend WithEvents pass As System.Windows.Forms.TextBox
     Friend WithEvents LANDANORNo As System.Windows.Forms.TextBox
-    Friend WithEvents LABELURL As System.Windows.Forms.Label
+    Friend WithEvents LANDANORLabel As System.Windows.Forms.Label
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents savedir As System.Windows.Forms.TextBox
     Friend WithEvents filebtn As System.Windows.Forms.Button
